@@ -1,0 +1,15 @@
+#!/usr/bin/env bash
+# Builds every part and the stand-ins in stubs/, then runs all the tests under Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")"
+gcc -shared -fPIC -Wall -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11 -lXfixes -lpthread
+dotnet build GamesGraphicsMedia.slnx
+if [ -z "${DISPLAY:-}" ]; then
+  Xvfb :99 -screen 0 1280x1024x24 & xvfb=$!
+  trap 'kill $xvfb' EXIT
+  export DISPLAY=:99
+  sleep 2
+fi
+# Mono keeps the user's registry and settings under HOME: the tests get a fresh one.
+HOME=$(mktemp -d) LD_LIBRARY_PATH="$PWD/stubs/user32${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" MONO_IOMAP=all \
+  dotnet test GamesGraphicsMedia.slnx --no-build
