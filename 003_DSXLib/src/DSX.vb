@@ -11,9 +11,10 @@ Imports Microsoft.DirectX.DirectSound
 Public Class DSX : Implements IComInterface, IDisposable
 
     ''' <summary>
-    ''' The second parameter is declared Integer so that 0 can be passed as a null pointer.
+    ''' The first parameter is declared IntPtr so that IntPtr.Zero can be passed as a null pointer:
+    ''' any window class matches, and the title is the window name.
     ''' </summary>
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As Integer) As IntPtr
+    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As IntPtr, ByVal lpWindowName As String) As IntPtr
 
     '----------------------------------------------------------------------------
     'DirectSound
@@ -62,7 +63,7 @@ Public Class DSX : Implements IComInterface, IDisposable
         On Error GoTo ErrHandler
         ' Returns False if the window is not found or if any step raises an error.
         Initialize = False
-        Dim Handle As IntPtr = FindWindow(title, 0)
+        Dim Handle As IntPtr = FindWindow(IntPtr.Zero, title)
         If Handle.Equals(IntPtr.Zero) Then Exit Function 'ウィンドウが見つからない
         'タイトルからのhWnd(Window Handle)の取得
         'ウィンドウハンドル
