@@ -5,9 +5,10 @@ cd "$(dirname "$0")"
 gcc -shared -fPIC -Wall -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11 -lXfixes -lpthread
 dotnet build GamesGraphicsMedia.slnx
 if [ -z "${DISPLAY:-}" ]; then
-  Xvfb :99 -screen 0 1280x1024x24 & xvfb=$!
+  n=99; while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
+  Xvfb :$n -screen 0 1280x1024x24 & xvfb=$!
   trap 'kill $xvfb' EXIT
-  export DISPLAY=:99
+  export DISPLAY=:$n
   sleep 2
 fi
 # Mono keeps the user's registry and settings under HOME: the tests get a fresh one.
