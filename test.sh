@@ -6,11 +6,11 @@ gcc -shared -fPIC -Wall -o stubs/user32/libuser32.so stubs/user32/user32.c -lX11
 dotnet build GamesGraphicsMedia.slnx
 if [ -z "${DISPLAY:-}" ]; then
   n=99; while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
-  Xvfb :$n -screen 0 1280x1024x24 & xvfb=$!
+  Xvfb :$n -screen 0 1280x1024x24 -noreset & xvfb=$!
   trap 'kill $xvfb' EXIT
   export DISPLAY=:$n
   sleep 2
 fi
 # Mono keeps the user's registry and settings under HOME: the tests get a fresh one.
-HOME=$(mktemp -d) LD_LIBRARY_PATH="$PWD/stubs/user32${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" MONO_IOMAP=all \
-  dotnet test GamesGraphicsMedia.slnx --no-build
+HOME=$(mktemp -d) LD_LIBRARY_PATH="$PWD/stubs/user32${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" \
+  dotnet test GamesGraphicsMedia.slnx --no-build -m:1
