@@ -119,11 +119,12 @@ namespace Com.FenneLia
 		private void AddClipboardContent()
 		{
 			IDataObject data = Clipboard.GetDataObject();
-			if (data == null || data.GetFormats().Length == 0)
+			string[] formats = data == null ? new string[0] : data.GetFormats();
+			if (formats.Length == 0)
 			{
 				return;
 			}
-			string format = data.GetFormats()[0];
+			string format = formats[0];
 			if (data.GetDataPresent(DataFormats.UnicodeText))
 			{
 				format = DataFormats.UnicodeText;
