@@ -17,6 +17,15 @@ namespace ScreenSaverGadget
             {
                 components.Dispose();
             }
+            // A running preview is stopped with the control.
+            if (disposing && screenSaverProc != null)
+            {
+                if (!screenSaverProc.HasExited)
+                {
+                    screenSaverProc.Kill();
+                }
+                screenSaverProc.Dispose();
+            }
             base.Dispose(disposing);
         }
 

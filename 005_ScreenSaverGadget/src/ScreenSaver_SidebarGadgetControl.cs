@@ -51,11 +51,14 @@ namespace ScreenSaverGadget
         {
             try
             {
-                // Only one preview runs at a time; the previous process is killed before the new
-                // path is checked.
+                // Only one preview runs at a time; the previous process, unless it has exited
+                // already, is killed before the new path is checked.
                 if (screenSaverProc != null)
                 {
-                    screenSaverProc.Kill();
+                    if (!screenSaverProc.HasExited)
+                    {
+                        screenSaverProc.Kill();
+                    }
                     screenSaverProc = null;
                 }
 
@@ -68,7 +71,7 @@ namespace ScreenSaverGadget
                     }
                     // /p with this control's window handle asks the screensaver to run in preview
                     // mode, drawing inside this panel.
-                    ProcessStartInfo nfo = new ProcessStartInfo(screenSaverPath, "\"/p" + this.Handle.ToString() + "\"");
+                    ProcessStartInfo nfo = new ProcessStartInfo(screenSaverPath, "/p " + this.Handle.ToString());
                     nfo.UseShellExecute = false;
                     screenSaverProc = Process.Start(nfo);
                 }

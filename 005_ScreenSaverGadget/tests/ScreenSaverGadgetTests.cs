@@ -1,5 +1,7 @@
 using System;
+using System.Diagnostics;
 using System.IO;
+using System.Reflection;
 using ScreenSaverGadget;
 using Xunit;
 
@@ -11,6 +13,21 @@ public class ScreenSaverGadgetTests
     {
         using (ScreenSaver_SidebarGadgetControl control = new ScreenSaver_SidebarGadgetControl())
         {
+            control.ScreensaverPath = "";
+            Assert.False(control.Visible);
+        }
+    }
+
+    [Fact]
+    public void APreviewThatHasExitedAlreadyIsLeftBehind()
+    {
+        using (ScreenSaver_SidebarGadgetControl control = new ScreenSaver_SidebarGadgetControl())
+        {
+            // No screensaver can start here, so a short process stands in for a preview that closed.
+            Process preview = Process.Start(new ProcessStartInfo("true") { UseShellExecute = false });
+            preview.WaitForExit();
+            typeof(ScreenSaver_SidebarGadgetControl).GetField("screenSaverProc", BindingFlags.NonPublic | BindingFlags.Instance)
+                .SetValue(control, preview);
             control.ScreensaverPath = "";
             Assert.False(control.Visible);
         }
