@@ -110,13 +110,14 @@ namespace Lupa
                 // a source of 151x101.
                 Rectangle recdestino = new Rectangle(0, 0, (int)grafico.VisibleClipBounds.Width + _nivelZoom, (int)grafico.VisibleClipBounds.Height + _nivelZoom);
                 Rectangle recFuente = ObtenerSeccionZoom(recdestino, _nivelZoom);
-                Bitmap miBitmap = new Bitmap(recFuente.Width, recFuente.Height, grafico);
-                Graphics otrografico = Graphics.FromImage(miBitmap);
-                otrografico.CopyFromScreen(recFuente.X, recFuente.Y, 0, 0, new Size(recFuente.Width, recFuente.Height));
-                grafico.DrawImage(miBitmap, recdestino);
-                // A bitmap and a Graphics are created on every paint, so both are disposed here.
-                otrografico.Dispose();
-                miBitmap.Dispose();
+                // A bitmap and a Graphics are created on every paint, so both are disposed, also
+                // when the copy or the draw fails.
+                using (Bitmap miBitmap = new Bitmap(recFuente.Width, recFuente.Height, grafico))
+                using (Graphics otrografico = Graphics.FromImage(miBitmap))
+                {
+                    otrografico.CopyFromScreen(recFuente.X, recFuente.Y, 0, 0, new Size(recFuente.Width, recFuente.Height));
+                    grafico.DrawImage(miBitmap, recdestino);
+                }
             }
             catch
             {
@@ -127,8 +128,8 @@ namespace Lupa
 
 
         /// <summary>
-        /// The source section is centred on the pointer and held inside the screen area that starts
-        /// at 0,0.
+        /// The source section is centred on the pointer and held inside the virtual screen, whose
+        /// left and top are negative when a monitor lies left of or above the primary one.
         /// </summary>
         private Rectangle ObtenerSeccionZoom(Rectangle recdest, int nivelZoom)
         {
@@ -136,31 +137,30 @@ namespace Lupa
             int y = 0;
             int recwidth = recdest.Width / nivelZoom;
             int recheight = recdest.Height / nivelZoom;
-            int screenWidth, screenHeight;
-            screenWidth = SystemInformation.VirtualScreen.Width;
-            screenHeight = SystemInformation.VirtualScreen.Height;
+            Rectangle screen = SystemInformation.VirtualScreen;
             // With the pointer at 0,0, the section stays at the top-left corner.
             if (!Control.MousePosition.IsEmpty)
             {
                 x = Control.MousePosition.X - recwidth / 2;
-                if (x + recwidth > screenWidth ) 
+                if (x + recwidth > screen.Right ) 
                 { 
-                    x = screenWidth - recwidth; 
+                    x = screen.Right - recwidth; 
                 }
                 // This runs after the right-edge clamp, so a section wider than the screen starts
-                // at 0. Example: pointer X 10 and width 151 give -65, which is clamped to 0.
-                if (x < 0)
+                // at its left edge. Example: pointer X 10 and width 151 give -65, which is clamped
+                // to 0 on a screen that starts at 0.
+                if (x < screen.Left)
                 {
-                    x = 0;
+                    x = screen.Left;
                 }
                 y = Control.MousePosition.Y - recheight / 2;
-                if (y + recheight > screenHeight) 
+                if (y + recheight > screen.Bottom) 
                 {
-                    y = screenHeight - recheight;
+                    y = screen.Bottom - recheight;
                 }
-                if (y < 0)
+                if (y < screen.Top)
                 {
-                    y = 0;
+                    y = screen.Top;
                 }
             }
 
