@@ -76,7 +76,7 @@ namespace Com.FenneLia
 				}
 				
 				if(tp.runningInstances > prevRunningInstances ||
-				   tp.pid != prevPid)
+				   (tp.runningInstances == prevRunningInstances && tp.pid != prevPid))
 				{
 					// Returns at the first changed entry, so later entries keep stale counts until
 					// the next check.
