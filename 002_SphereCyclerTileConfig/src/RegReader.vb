@@ -52,10 +52,11 @@ Public Class RegReader
             InSubKey = Replace(InSubKey, "\", "\\")
         End If
 
-        Dim TempKey As RegistryKey = RegistryHiveConv(InRegistryHive).OpenSubKey(InSubKey)
         ' OpenSubKey returns Nothing for a missing key; there is no Try, so other failures reach
         ' the caller.
-        Return (Not (IsNothing(TempKey)))
+        Using TempKey As RegistryKey = RegistryHiveConv(InRegistryHive).OpenSubKey(InSubKey)
+            Return (Not (IsNothing(TempKey)))
+        End Using
 
     End Function
 
@@ -68,8 +69,9 @@ Public Class RegReader
             End If
 
             ' CreateSubKey also opens an existing key, so True covers both.
-            Dim TempKey As RegistryKey = RegistryHiveConv(InRegistryHive).CreateSubKey(InSubKey)
-            Return True
+            Using TempKey As RegistryKey = RegistryHiveConv(InRegistryHive).CreateSubKey(InSubKey)
+                Return True
+            End Using
 
         Catch ex As Exception
 
@@ -89,8 +91,9 @@ Public Class RegReader
 
             ' The key must already exist; if it does not, TempKey is Nothing, SetValue throws and
             ' False is returned.
-            Dim TempKey As RegistryKey = RegistryHiveConv(InRegistryHive).OpenSubKey(InSubKey, True)
-            TempKey.SetValue(InValueName, InValue)
+            Using TempKey As RegistryKey = RegistryHiveConv(InRegistryHive).OpenSubKey(InSubKey, True)
+                TempKey.SetValue(InValueName, InValue)
+            End Using
             Return True
 
         Catch ex As Exception
@@ -110,9 +113,10 @@ Public Class RegReader
                 InSubKey = Replace(InSubKey, "\", "\\")
             End If
 
-            Dim TempKey As RegistryKey = RegistryHiveConv(InRegistryHive).OpenSubKey(InSubKey, True)
-            ' DefaultValue covers only a missing value name.
-            Return CStr(TempKey.GetValue(InValueName, DefaultValue))
+            Using TempKey As RegistryKey = RegistryHiveConv(InRegistryHive).OpenSubKey(InSubKey, True)
+                ' DefaultValue covers only a missing value name.
+                Return CStr(TempKey.GetValue(InValueName, DefaultValue))
+            End Using
 
         Catch ex As Exception
 

@@ -69,8 +69,9 @@ Public Class frmMain
 
         ' Passing the current path back with flag 3 (SPIF_UPDATEINIFILE Or SPIF_SENDWININICHANGE)
         ' makes Windows reapply the wallpaper using the two values just written, so this call must
-        ' stay after both writes.
-        SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, wpath, 3)
+        ' stay after both writes. An empty path would remove the wallpaper, so an unread path
+        ' skips the call.
+        If wpath <> "" Then SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, wpath, 3)
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
