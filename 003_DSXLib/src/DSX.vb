@@ -174,7 +174,10 @@ ErrHandler:
         Sound = Nothing
 
         '他オブジェクトの解放
-        DSDevice.Dispose()
+        ' Nothing when Initialize found no window.
+        If Not (DSDevice Is Nothing) Then
+            DSDevice.Dispose()
+        End If
 
     End Sub
 End Class
