@@ -91,7 +91,7 @@ ErrHandler:
         Dim arrayIndex As Short = -1
         ' The first empty slot is reused. For example, the first load gets 0, and the second
         ' grows the arrays to index 1.
-        For index As Short = CShort(0) To CShort(UBound(Sound))
+        For index As Short = 0 To CShort(UBound(Sound))
             If Sound(index) Is Nothing Then
                 arrayIndex = index
                 Exit For
@@ -161,7 +161,7 @@ ErrHandler:
     Public Sub Terminate() Implements IComInterface.Terminate
 
         '効果音の解放
-        For index As Short = CShort(0) To CShort(UBound(Sound))
+        For index As Short = 0 To CShort(UBound(Sound))
 
             If Not Sound(index) Is Nothing Then
                 Sound(index).Dispose()
