@@ -37,7 +37,7 @@ namespace ScreenSaverGadget
         /// </summary>
         private void InitializeComponent()
         {
-            (this).SuspendLayout();
+            this.SuspendLayout();
             // 
             // ScreenSaver_SidebarGadgetControl
             // 
