@@ -67,11 +67,11 @@ Public Class frmMain
         RegReader.WriteValue(RegReader._RegistryHive._CurrentUser, _
                                     "Control Panel\Desktop", "TileWallpaper", wlayout)
 
-        ' Passing the current path back with flag 3 (SPIF_UPDATEINIFILE Or SPIF_SENDWININICHANGE)
+        ' Passing the current path back with SPIF_UPDATEINIFILE Or SPIF_SENDWININICHANGE
         ' makes Windows reapply the wallpaper using the two values just written, so this call must
         ' stay after both writes. An empty path would remove the wallpaper, so an unread path
         ' skips the call.
-        If wpath <> "" Then SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, wpath, 3)
+        If wpath <> "" Then SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, wpath, SPIF_UPDATEINIFILE Or SPIF_SENDWININICHANGE)
     End Sub
 
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
