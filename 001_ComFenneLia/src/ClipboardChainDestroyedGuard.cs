@@ -38,11 +38,9 @@ namespace Com.FenneLia
 			this.timer.AutoReset = true;
 			this.timer.Start();
 			
-			TroublesomeProcess tp;
 			foreach(String n in this.troublesomeProcessesNames)
 			{
-				tp = new TroublesomeProcess(n);
-				this.troublesomeProcesses.Add(tp);
+				this.troublesomeProcesses.Add(new TroublesomeProcess(n));
 			}
 			
 			// Primes the counts and pids so the first timer tick reports only instances started
@@ -54,7 +52,6 @@ namespace Com.FenneLia
 		{
 			int prevRunningInstances;
 			int prevPid;
-			Process[] processes;
 			foreach(TroublesomeProcess tp in this.troublesomeProcesses)
 			{
 				prevRunningInstances = tp.runningInstances;
@@ -63,8 +60,7 @@ namespace Com.FenneLia
 				
 				// The process list is re-read for each tracked name; a name matches any process
 				// whose name starts with it.
-				processes = Process.GetProcesses();
-				foreach(Process p in processes)
+				foreach(Process p in Process.GetProcesses())
 				{
 					if(p.ProcessName.StartsWith(tp.name))
 					{
